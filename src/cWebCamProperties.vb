@@ -4,7 +4,7 @@ Imports ConfigurazioneCanali
 Imports GestioneUtenti
 <Serializable()> _
 Public Class cWebCamProperties
-    Inherits ClassiBase.cControlProperties
+    Inherits cControlProperties
 
 #Region "Private"
     Private mVariableID As String = ""
