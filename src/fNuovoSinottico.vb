@@ -122,6 +122,7 @@ Public Class fNuovoSinottico
     Private Sub Aggiungi(ByVal p As cControlProp, Optional ByVal iPosizione As Integer = -1)
         mCoppie.Insert(If(iPosizione < 0, mCoppie.Count, iPosizione), p)
         pnlSinottico.Controls.Add(p.Control)
+        p.Control.BringToFront()
         AddHandler p.Control.MouseDown, AddressOf Control_MouseDown
         AddHandler p.Control.MouseMove, AddressOf Control_MouseMove
         AddHandler p.Control.MouseUp, AddressOf Control_MouseUp

@@ -43,8 +43,8 @@ Public Class DatiTest
         Dim lista As cListaSinottici = Ambiente.Carica()
         lista.Tipi.Remove("S1")
         lista.Tipi.Item("S2").Controls.Add(New cLabelProperties With {.Name = "L9"})
-        Ambiente.Esegui("CREATE TRIGGER NoC BEFORE DELETE ON ConfSinottici BEGIN SELECT RAISE(ABORT, 'salvataggio rifiutato'); END;" &
-                        "CREATE TRIGGER NoL BEFORE DELETE ON LabelSinottici BEGIN SELECT RAISE(ABORT, 'salvataggio rifiutato'); END")
+        Ambiente.Esegui("CREATE TRIGGER NoC BEFORE INSERT ON ConfSinottici BEGIN SELECT RAISE(ABORT, 'salvataggio rifiutato'); END;" &
+                        "CREATE TRIGGER NoL BEFORE INSERT ON LabelSinottici BEGIN SELECT RAISE(ABORT, 'salvataggio rifiutato'); END")
         Try
             Assert.False(lista.SalvaDati())
             Assert.Contains("salvataggio rifiutato", lista.ExMessage)

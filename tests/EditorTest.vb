@@ -27,7 +27,7 @@ Public Class EditorTest
         Dim sfondo As String = Path.Combine(Path.GetTempPath, "sfondo" & Guid.NewGuid.ToString("N") & ".png")
         Call New Bitmap(40, 30).Save(sfondo, Imaging.ImageFormat.Png)
         Dim f As fConfSinottici = Ambiente.ApriForm()
-        Dim attivita As Integer
+        Dim attivita As Integer, davanti As String = Nothing
         AddHandler f.UserActive, Sub() attivita += 1
         Dim op As New Operatore(
             Sub(ed)
@@ -42,6 +42,7 @@ Public Class EditorTest
                 Cambia(ed, "Text", "Apri")
                 Trascina(Ambiente.Trova(Of Control)(ed, "Button1"), 100, 50)
                 Ambiente.Premi(ed, "WebCam")
+                davanti = Ambiente.Trova(Of Panel)(ed, "pnlSinottico").Controls(0).Name
                 Cambia(ed, "VariableID", "P1")
                 Ambiente.Premi(ed, "Annulla")
                 Operatore.Clic("OK")(ed)
@@ -57,6 +58,7 @@ Public Class EditorTest
         Assert.Equal({"P2", "False"}, {label.VariableID, label.IsConstant.ToString})
         Assert.Equal({"Apri", "110", "60"}, {pulsante.Text, pulsante.Left.ToString, pulsante.Top.ToString})
         Assert.Equal("", CType(s.Controls(3), cWebCamProperties).VariableID)
+        Assert.Equal("WebCam1", davanti)
         Assert.True(attivita > 10)
         f.Dispose()
     End Sub
