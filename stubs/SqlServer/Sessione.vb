@@ -148,16 +148,16 @@ Public Class Sessione
     ''' </summary>
     Private Sub Risultati(ByVal w As Scrittore, ByVal sql As String, ByVal parametri As IEnumerable(Of SqliteParameter), ByVal rpc As Boolean)
         Dim fine As Byte = If(rpc, CByte(&HFE), CByte(&HFD))
-        Dim risultati As List(Of Risultato)
+        Dim insiemi As List(Of Risultato)
         Dim toccate As Integer
         Try
-            risultati = Esegui(sql, parametri, toccate)
+            insiemi = Esegui(sql, parametri, toccate)
         Catch ex As Exception
             Errore(w, ex.Message)
             w.Done(fine, 2, 0)
             Return
         End Try
-        For Each r As Risultato In risultati
+        For Each r As Risultato In insiemi
             ScriviRisultato(w, r)
             w.Done(If(rpc, CByte(&HFF), CByte(&HFD)), &H11, r.Righe.Count)
         Next
