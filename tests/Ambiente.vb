@@ -99,7 +99,11 @@ Public Class Ambiente
         f.Controls.OfType(Of ToolStrip).SelectMany(Function(t) t.Items.Cast(Of ToolStripItem)).First(Function(i) i.Text = testo).PerformClick()
     End Sub
 
-    Public Shared Cartella As String = Path.Combine(Path.GetTempPath, "immagini_sinottici")
+    ''' <summary>
+    ''' A new folder each run: Mono's file dialog can hang when it is closed while it makes the
+    ''' thumbnails of the images it lists.
+    ''' </summary>
+    Public Shared Cartella As String = Path.Combine(Path.GetTempPath, "immagini_sinottici" & Guid.NewGuid.ToString("N"))
 
     ''' <summary>
     ''' fConfSinottici as the host opens it, for a user of group A.
