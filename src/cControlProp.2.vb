@@ -72,13 +72,20 @@ Imports System.Windows.Forms
     ''' </summary>
     ''' <param name="iDescr">Descrizione del tooltip</param>
     Public Sub ImpostaToolTip(ByVal iDescr As String)
-        mToolTip = New ToolTip
+        If mToolTip Is Nothing Then mToolTip = New ToolTip
         mToolTip.SetToolTip(mControl, iDescr)
     End Sub
     ''' <summary>
     ''' Imposta il menu visibile sulla label
     ''' </summary>
     Public Sub ImpostaMenu(ByVal iRT As String, ByVal iSD As String, ByVal iIM As String, ByVal iPR As String, ByVal iVA As String, ByVal iCA As String, ByVal iDI As String, ByVal image As Image)
+        ' A menu built before is released with its items and the bitmaps converted for it; the
+        ' caller's image is left alone.
+        If MyMenu IsNot Nothing Then
+            TSIWebCam1.Image.Dispose()
+            TSIWebCam2.Image.Dispose()
+            MyMenu.Dispose()
+        End If
         MyMenu = New ContextMenuStrip
         MyMenu.Items.Clear()
         ' Add(String) on a ContextMenuStrip creates a ToolStripMenuItem, which is what lets the

@@ -207,19 +207,20 @@ Public Class cWebCamProp
 
 #Region "Metodi"
     ''' <summary>
-    ''' Creates a new ToolTip on each call. Call it only after the constructor has created
-    ''' mControl.
+    ''' Creates the ToolTip on the first call and updates its text on later ones. Call it only
+    ''' after the constructor has created mControl.
     ''' </summary>
     Public Sub ImpostaToolTip(ByVal iDescr As String)
-        mToolTip = New ToolTip
+        If mToolTip Is Nothing Then mToolTip = New ToolTip
         mToolTip.SetToolTip(mControl, iDescr)
     End Sub
 
     ''' <summary>
-    ''' Builds a new menu on each call, so Clear only empties the new strip. The menu becomes
-    ''' the PictureBox's context menu.
+    ''' Builds a new menu on each call and releases the one built before; Clear only empties the
+    ''' new strip. The menu becomes the PictureBox's context menu.
     ''' </summary>
     Public Sub ImpostaMenu()
+        If MyMenu IsNot Nothing Then MyMenu.Dispose()
         MyMenu = New ContextMenuStrip
         MyMenu.Items.Clear()
         TSIShot = CType(MyMenu.Items.Add("Shot"), ToolStripMenuItem)

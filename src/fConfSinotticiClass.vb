@@ -15,6 +15,7 @@ Public Class fConfSinotticiClass
     Private mSaveDirectory As String
     Public Event UserActive()
     Private mErrIngr As String = "Errore nel caricamento della lista degli ingressi. "
+    Private mErrUsc As String = "Errore nel caricamento della lista delle uscite. "
     Private mErrGr As String = "Errore nel caricamento della lista dei gruppi. "
     Private mErrCar As String = "Errore nel caricamento della configurazione dei Sinottici. "
     Private mErrSalva As String = "Errore nel salvataggio della configurazione dei Sinottici. "
@@ -59,7 +60,11 @@ Public Class fConfSinotticiClass
             MsgBox(mErrIngr & ListaCan.ExMessage, MsgBoxStyle.Exclamation, mMsgBoxCap)
             Return False
         End If
-        ListaUscite.CaricaDati()
+        res = ListaUscite.CaricaDati
+        If Not res Then
+            MsgBox(mErrUsc & ListaUscite.ExMessage, MsgBoxStyle.Exclamation, mMsgBoxCap)
+            Return False
+        End If
         res = mListaGruppi.CaricaDati
         If Not res Then
             MsgBox(mErrGr & mListaGruppi.ExMessage, MsgBoxStyle.Exclamation, mMsgBoxCap)
@@ -205,6 +210,7 @@ Public Class fConfSinotticiClass
         MyBase.UpdateLanguage(Lang)
         If Lang.SetSection("fConfSinotticiClass") Then
             mErrIngr = Lang.CercaVoce("ErrIngr", mErrIngr)
+            mErrUsc = Lang.CercaVoce("ErrUsc", mErrUsc)
             mErrGr = Lang.CercaVoce("ErrGr", mErrGr)
             mErrCar = Lang.CercaVoce("ErrCar", mErrCar)
             mErrSalva = Lang.CercaVoce("ErrSalva", mErrSalva)
