@@ -218,16 +218,14 @@ Public Class cButtonProp
     ''' Satisfies the base contract by returning the field-backed copy typed as cControlProperties.
     ''' </summary>
     Public Overrides Function CloneToProperties() As cControlProperties
-        Dim iButtonProp As cButtonProperties = CloneToButtonProperties()
-        Return iButtonProp
+        Return CloneToButtonProperties()
     End Function
 
     ''' <summary>
     ''' Satisfies the base contract by returning a copy with its own Button, typed as cControlProp.
     ''' </summary>
     Public Overrides Function Clone() As cControlProp
-        Dim ButtonProp As cControlProp = CloneToButtonProp()
-        Return ButtonProp
+        Return CloneToButtonProp()
     End Function
 
 End Class

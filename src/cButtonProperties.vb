@@ -161,10 +161,6 @@ Public Class cButtonProperties
         ButtonProp.Width = Me.Width
         ButtonProp.Height = Me.Height
 
-        Dim iListKnownColor As Array = System.Enum.GetValues(GetType(System.Drawing.KnownColor))
-        Dim iListColor(iListKnownColor.Length) As KnownColor
-        Array.Copy(iListKnownColor, iListColor, iListKnownColor.Length)
-
         ' Colors are assigned after Name and geometry, but no shown property depends on another,
         ' so the order carries no meaning.
         ButtonProp.BackColor = Me.BackColor

@@ -306,15 +306,11 @@ Imports System.Windows.Forms
     End Function
 
     Public Overrides Function CloneToProperties() As cControlProperties
-        Dim MyC As cControlProperties
-        MyC = CloneToLabelProperties()
-        Return MyC
+        Return CloneToLabelProperties()
     End Function
 
     Public Overrides Function Clone() As cControlProp
-        Dim MyC As cControlProp
-        MyC = CloneToLabelProp()
-        Return MyC
+        Return CloneToLabelProp()
     End Function
 #End Region
 
@@ -424,8 +420,7 @@ End Class
     ''' ritorna una nuova istanza del label property attuale
     ''' </summary>
     Public Function Clone() As cLabelProperties
-        Dim NProp As cLabelProperties = CloneObject(Of cLabelProperties)(Me)
-        Return NProp
+        Return CloneObject(Of cLabelProperties)(Me)
     End Function
     ''' <summary>
     ''' Builds the runtime label from the stored data. IsConstant is set before VariableField and
@@ -439,10 +434,6 @@ End Class
         NProp.Top = Top
         NProp.Width = Width
         NProp.Height = Height
-
-        Dim Colors As Array = System.Enum.GetValues(GetType(KnownColor))
-        Dim KnownColors As KnownColor() = New KnownColor(Colors.Length) {}
-        Array.Copy(Colors, KnownColors, Colors.Length)
 
         NProp.BackColor = BackColor
         NProp.ForeColor = ForeColor

@@ -34,8 +34,7 @@ Public Class cListaSinottici
                         ' LS_Properties holds the bytes written by Serialize in SalvaDati. A row
                         ' that does not deserialize to a cControlProperties throws, which ends the
                         ' whole load with False.
-                        Dim MyOb As Object = CType(Deserialize(dr("LS_Properties")), Object)
-                        Dim MyProp As cControlProperties = CType(MyOb, cControlProperties)
+                        Dim MyProp As cControlProperties = CType(Deserialize(dr("LS_Properties")), cControlProperties)
                         MyS.Controls.Add(MyProp)
                     Next
                 Next
