@@ -25,8 +25,8 @@ Public Class cListaSinottici
                 For Each MyS As cSinottico In mTipi.Values
                     Dim adapt As SqlDataAdapter
                     Dim ds As New DataSet
-                    Dim select_1_query As String = "SELECT * FROM LabelSinottici where LS_NomeSinottico=@NomeSinottico"
-                    adapt = New SqlDataAdapter(select_1_query, conne)
+                    Dim LabelQuery As String = "SELECT * FROM LabelSinottici where LS_NomeSinottico=@NomeSinottico"
+                    adapt = New SqlDataAdapter(LabelQuery, conne)
                     ' Labels are matched to their diagram by Descrizione, not by a separate key.
                     adapt.SelectCommand.Parameters.AddWithValue("@NomeSinottico", MyS.Descrizione)
                     adapt.Fill(ds, "LabelSinottici")
@@ -75,7 +75,7 @@ Public Class cListaSinottici
                 comm.ExecuteNonQuery()
                 For Each MyS As cSinottico In mTipi.Values
 
-                    For Each MyC2 As cControlProperties In MyS.Controls
+                    For Each MyC As cControlProperties In MyS.Controls
                         ExeQuery = "INSERT_LABELSINOTTICI"
                         comm = New SqlCommand(ExeQuery, conne)
 
@@ -87,9 +87,9 @@ Public Class cListaSinottici
                         Dim param As SqlParameter = comm.Parameters.Add("@NomeSinottico", SqlDbType.VarChar, 50)
                         param.Value = MyS.Descrizione
                         param = comm.Parameters.Add("@Name", SqlDbType.VarChar, 255)
-                        param.Value = MyC2.Name
+                        param.Value = MyC.Name
                         param = comm.Parameters.Add("@Properties", SqlDbType.VarBinary)
-                        param.Value = Serialize(MyC2)
+                        param.Value = Serialize(MyC)
                         comm.ExecuteNonQuery()
                     Next
                 Next

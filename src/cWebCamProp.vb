@@ -89,7 +89,7 @@ Public Class cWebCamProp
             mWebCamClass = value
             ' Handlers are added on every assignment and never removed. The value must not be
             ' Nothing, and assigning the same instance twice forwards each event twice.
-            AddHandler mWebCamClass.DownloadComplete, AddressOf MyEvDownloadComlete
+            AddHandler mWebCamClass.DownloadComplete, AddressOf MyEvDownloadComplete
             AddHandler mWebCamClass.DownloadError, AddressOf MyEvDownloadError
         End Set
     End Property
@@ -241,7 +241,7 @@ Public Class cWebCamProp
     ''' <summary>
     ''' Raised again with Me as sender so listeners get this control rather than the cWebCam.
     ''' </summary>
-    Private Sub MyEvDownloadComlete(ByVal sender As Object, ByRef ms As System.IO.MemoryStream)
+    Private Sub MyEvDownloadComplete(ByVal sender As Object, ByRef ms As System.IO.MemoryStream)
         RaiseEvent EvDownloadComplete(Me, ms)
     End Sub
 
