@@ -47,6 +47,7 @@ Public Class Ambiente
 
     Public Sub Dispose() Implements IDisposable.Dispose
         mServer.Kill()
+        If Directory.Exists(Cartella) Then Directory.Delete(Cartella, True)
     End Sub
 
     Public Shared Sub Esegui(ByVal sql As String)
